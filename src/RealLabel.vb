@@ -56,8 +56,8 @@ Public Partial Class RealLabel
     End Enum
 
     ''' <summary>
-    ''' Starts as a CreateGraphics object for measuring. PaintImage replaces it with the Graphics of
-    ''' each new bitmap.
+    ''' Starts as the Graphics of a one pixel bitmap for measuring. PaintImage replaces it with the
+    ''' Graphics of each new bitmap.
     ''' </summary>
     Private g As Drawing.Graphics
     Private backClr, bdrClr, foreClr As Drawing.Color
@@ -121,8 +121,11 @@ Public Partial Class RealLabel
         InitializeComponent()
 
         ' g must exist before Font is assigned, because the Font setter runs RenderLabel, which
-        ' measures text with g.
-        g = Me.CreateGraphics
+        ' measures text with g. It draws on a one pixel bitmap, so no window is created before the
+        ' label has a parent, and the text starts as the Text setter would leave Nothing.
+        gImg = New Drawing.Bitmap(1, 1)
+        g = Drawing.Graphics.FromImage(gImg)
+        sText = " "
         Font = New Drawing.Font("Arial", 10, Drawing.FontStyle.Regular, _
             Drawing.GraphicsUnit.Point)
         backClr = SystemColors.Control
@@ -442,12 +445,12 @@ Public Partial Class RealLabel
 
         'Draw Glass Effect
         If bGlass = True And Not Border = BorderType.Rounded Then
-            ' Matrix methods prepend by default, so these steps act before the earlier translation
-            ' and rotation. When both alignments are 0, as with auto-size, the result is the
-            ' identity and the glass is drawn unrotated.
-            m.Translate(-alignX, -alignY)
+            ' Matrix methods prepend by default, so the step added last acts first: the translation
+            ' is undone before the rotation, the result is the identity, and the glass is drawn
+            ' unrotated at the top whatever the alignment.
             c = New Drawing.PointF(CType(halfW + shiftH, Single), CType(halfH + shiftV, Single))
             m.RotateAt(-txtAngle, c)
+            m.Translate(-alignX, -alignY)
             g.Transform = m
             DrawGlassEffect(g)
         End If
