@@ -95,8 +95,10 @@ Public Class PropertyEditor
 
         Public Sub New(ByVal label As RealLabel, ByVal prefix As String)
             lbl = label
-            clrProp = System.ComponentModel.TypeDescriptor.GetProperties(label)(prefix & "Colors")
-            posProp = System.ComponentModel.TypeDescriptor.GetProperties(label)(prefix & "Pos")
+            Dim props As System.ComponentModel.PropertyDescriptorCollection = _
+                System.ComponentModel.TypeDescriptor.GetProperties(label)
+            clrProp = props(prefix & "Colors")
+            posProp = props(prefix & "Pos")
             Dim clrs() As Drawing.Color = clrProp.GetValue(label)
             Dim positions() As String = CStr(posProp.GetValue(label)).Split(","c)
             For i As Integer = 0 To Math.Min(clrs.Length, positions.Length) - 1
