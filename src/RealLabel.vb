@@ -263,7 +263,7 @@ Public Partial Class RealLabel
 
         ' The fill comes before the outline so the border stays on top. The area outside the
         ' curved corners keeps what was painted earlier.
-        If grClr IsNot Nothing And useGrad = True And grClr.Length = grPos.Length Then
+        If grClr IsNot Nothing AndAlso useGrad = True AndAlso grClr.Length = grPos.Length Then
             Cblend.Colors = grClr
             Cblend.Positions = grPos
             backLB = New Drawing.Drawing2D.LinearGradientBrush(Me.ClientRectangle, _
@@ -391,7 +391,7 @@ Public Partial Class RealLabel
 
         ' Rounded borders fill their own gradient inside the curved path, so the rectangle fill is
         ' skipped for them. The colour and position arrays must be the same length for the blend.
-        If grClr IsNot Nothing And useGrad = True And Not Border = BorderType.Rounded And grClr.Length = grPos.Length Then
+        If grClr IsNot Nothing AndAlso useGrad = True AndAlso Not Border = BorderType.Rounded AndAlso grClr.Length = grPos.Length Then
             backLB = New Drawing.Drawing2D.LinearGradientBrush(Me.ClientRectangle, _
             Drawing.Color.White, Drawing.Color.Blue, grAngle)
             Cblend.Colors = grClr

@@ -41,6 +41,11 @@ Public Class RealLabelTests
         lbl.GradColors = New Color() {Color.Red, Color.Blue}
         Assert.True(Near(Color.Red, Drawn(lbl).GetPixel(1, 35)))
         Assert.True(Near(Color.Blue, Drawn(lbl).GetPixel(98, 35)))
+        lbl.GradColors = Nothing
+        Assert.False(Near(Color.Blue, Drawn(lbl).GetPixel(98, 35)))
+        lbl.Border = RalsaVex.RealLabel.BorderType.Rounded
+        Assert.False(Near(Color.Blue, Drawn(lbl).GetPixel(98, 35)))
+        lbl.Border = RalsaVex.RealLabel.BorderType.None
 
         Dim tile As New Bitmap(10, 10)
         Graphics.FromImage(tile).Clear(Color.Lime)
