@@ -182,8 +182,10 @@ Public Partial Class RealLabel
         ' such as JPEG.
         encs.Param(0) = enc
         gImg.Save(buff, codec, encs)
-        ' A Bitmap built from a stream needs that stream to stay open for the bitmap's lifetime,
-        ' so buff must not be disposed while the returned image is in use.
+        ' Save leaves the stream at its end, so it is rewound before decoding. A Bitmap built from
+        ' a stream needs that stream to stay open for the bitmap's lifetime, so buff must not be
+        ' disposed while the returned image is in use.
+        buff.Position = 0
         Return New Drawing.Bitmap(buff)
 
     End Function
@@ -344,13 +346,16 @@ Public Partial Class RealLabel
     End Sub
 
     ''' <summary>
-    ''' Renders the whole control into a new bitmap each time and leaves g pointing at that bitmap's
-    ''' Graphics, which RenderLabel then measures with. The layers go background image, background
-    ''' gradient, border, image and text, then glass, so each one covers the one before.
+    ''' Renders the whole control into a new bitmap each time, disposing the previous bitmap and its
+    ''' Graphics, and leaves g pointing at the new bitmap's Graphics, which RenderLabel then
+    ''' measures with. The layers go background image, background gradient, border, image and text,
+    ''' then glass, so each one covers the one before.
     ''' </summary>
     Private Sub PaintImage()
 
         'Set the bitmap and graphic canvas
+        g.Dispose()
+        gImg.Dispose()
         gImg = New Drawing.Bitmap(Me.Width, Me.Height)
         g = Drawing.Graphics.FromImage(gImg)
         g.TextRenderingHint = txtQuality
