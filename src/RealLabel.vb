@@ -133,9 +133,8 @@ Public Partial Class RealLabel
         autoSz = True
         bdrClr = SystemColors.ControlText
         bdrWidth = 1
-        ' -1 is BorderType.None.
-        bdrType = -1
-        bdrStyle = 0
+        bdrType = BorderType.None
+        bdrStyle = BorderStyles.Solid
         imgShow = True
         txtAlign = Drawing.ContentAlignment.TopLeft
         txtRect.X = 1
