@@ -312,7 +312,6 @@ Public Partial Class RealLabel
     End Sub
 
     Private Function GetImageCodec(ByVal encDescription As Drawing.Imaging.ImageFormat) As Drawing.Imaging.ImageCodecInfo
-        Dim myCodec As Drawing.Imaging.ImageCodecInfo = Nothing
         Dim encs() As Drawing.Imaging.ImageCodecInfo = _
             Drawing.Imaging.ImageCodecInfo.GetImageEncoders
         For x As Integer = 0 To encs.Length - 1
@@ -322,7 +321,7 @@ Public Partial Class RealLabel
                 Return encs(x)
             End If
         Next
-        Return myCodec
+        Return Nothing
     End Function
 
     ''' <summary>
@@ -550,7 +549,7 @@ Public Partial Class RealLabel
                     alignX = Me.Width - txtRect.Width
                     alignY = Me.Height - txtRect.Height
                     If BorderWidth > 1 Then
-                        alignX = alignX - CType(bdrWidth * 2, Integer)
+                        alignX = alignX - bdrWidth * 2
                         alignY = alignY - (BorderWidth / 2)
                     End If
                 Case Drawing.ContentAlignment.MiddleCenter
@@ -563,7 +562,7 @@ Public Partial Class RealLabel
                     alignX = Me.Width - txtRect.Width
                     alignY = Me.Height / 2 - txtRect.Height / 2
                     If BorderWidth > 1 Then
-                        alignX = alignX - CType(bdrWidth * 2, Integer)
+                        alignX = alignX - bdrWidth * 2
                         alignY = alignY - (BorderWidth / 2)
                     End If
                 Case Drawing.ContentAlignment.TopCenter
@@ -573,7 +572,7 @@ Public Partial Class RealLabel
                     alignX = Me.Width - txtRect.Width
                     alignY = 0
                     If BorderWidth > 1 Then
-                        alignX = alignX - CType(bdrWidth * 2, Integer)
+                        alignX = alignX - bdrWidth * 2
                         alignY = BorderWidth / 4
                     End If
                 Case Else
@@ -710,7 +709,7 @@ Public Partial Class RealLabel
             Return bdrType
         End Get
         Set(ByVal value As BorderType)
-            bdrType = CType(value, Integer)
+            bdrType = value
             ' Rounded corners have a diameter of curve * 2, so a curve below 1 is raised to 8,
             ' giving 16 pixel corners.
             If value = BorderType.Rounded And CornerCurve < 1 Then
@@ -739,7 +738,7 @@ Public Partial Class RealLabel
             Return bdrStyle
         End Get
         Set(ByVal value As BorderStyles)
-            bdrStyle = CType(value, Integer)
+            bdrStyle = value
             ' Choosing Dash also raises a curve below 1 to 8, as Border does for Rounded.
             If value = BorderStyles.Dash And CornerCurve < 1 Then
                 CornerCurve = 8
