@@ -302,22 +302,22 @@ Public Partial Class RealLabel
             Drawing.Color.White, Drawing.Color.White, 90)
         ' The blend's positions must match the colours in count and run from 0 to 1, so
         ' GlassGradColors and GlassGradPos must be kept in step.
-        Dim clr As New Drawing.Drawing2D.ColorBlend(glassClr.Length)
-        clr.Colors = glassClr
-        clr.Positions = glassPos
-        lgbGlass.InterpolationColors = clr
+        Dim blend As New Drawing.Drawing2D.ColorBlend(glassClr.Length)
+        blend.Colors = glassClr
+        blend.Positions = glassPos
+        lgbGlass.InterpolationColors = blend
 
         g.FillPath(lgbGlass, p)
 
     End Sub
 
-    Private Function GetImageCodec(ByVal encDescription As Drawing.Imaging.ImageFormat) As Drawing.Imaging.ImageCodecInfo
+    Private Function GetImageCodec(ByVal imgFormat As Drawing.Imaging.ImageFormat) As Drawing.Imaging.ImageCodecInfo
         Dim encs() As Drawing.Imaging.ImageCodecInfo = _
             Drawing.Imaging.ImageCodecInfo.GetImageEncoders
         For x As Integer = 0 To encs.Length - 1
             ' Compares the encoder's description with the format's name, ignoring case. A format
             ' with no matching encoder gives Nothing.
-            If encs(x).FormatDescription.ToUpper = encDescription.ToString.ToUpper Then
+            If encs(x).FormatDescription.ToUpper = imgFormat.ToString.ToUpper Then
                 Return encs(x)
             End If
         Next
@@ -416,8 +416,8 @@ Public Partial Class RealLabel
                 ' keep the stroke inside. Example: width 4 on a 100 x 50 control gives (2, 2, 96,
                 ' 46). The Double is narrowed with round-half-to-even, so width 3 gives an inset
                 ' of 2 and width 1 gives 0.
-                Dim numi As Double = bdrWidth / 2
-                Dim r As New Drawing.Rectangle(numi, numi, Me.Width - bdrWidth, Me.Height - bdrWidth)
+                Dim inset As Double = bdrWidth / 2
+                Dim r As New Drawing.Rectangle(inset, inset, Me.Width - bdrWidth, Me.Height - bdrWidth)
                 Dim p As New Drawing.Pen(bdrClr)
                 p.DashStyle = BorderStyle
                 p.Width = bdrWidth
